@@ -24,7 +24,7 @@ if not os.path.exists(cert):
     subprocess.run(["openssl", "req", "-x509", "-newkey", "rsa:2048", "-nodes", "-days", "3650",
                     "-subj", "/CN=localhost", "-addext", "subjectAltName=DNS:localhost",
                     "-keyout", cert, "-out", cert], check=True, capture_output=True)
-    subprocess.run(["cert-sync", "--user", cert], check=True, capture_output=True)
+subprocess.run(["cert-sync", "--user", cert], check=True, capture_output=True)
 
 context = ssl.create_default_context(ssl.Purpose.CLIENT_AUTH)
 context.load_cert_chain(cert)

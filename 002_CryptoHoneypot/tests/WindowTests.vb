@@ -116,11 +116,11 @@ Public Class WindowTests
 
     <Fact>
     Public Sub AddFileHashesEveryRowAndDropsNeighbouringDuplicates()
-        Directory.CreateDirectory(Folder)
         Dim lines As String() = {Decoy("a.txt", "first"), Decoy("b.txt", "second")}
-        File.WriteAllLines(ListFile, {lines(0)})
         Open()
 
+        AddFiles("a.txt")
+        Assert.True(Find(Of Button)("btnRemove").Enabled)
         AddFiles("a.txt", "b.txt")
 
         Assert.Equal(lines, Rows())
