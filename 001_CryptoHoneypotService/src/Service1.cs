@@ -36,7 +36,18 @@ namespace Crypto_Honeypot_Service
 
             tmrMain = new System.Timers.Timer();
             tmrMain.Interval = 1000;
-            tmrMain.Elapsed += (_, __) => ScanFiles();
+            tmrMain.Elapsed += (_, __) =>
+            {
+                if (!System.Threading.Monitor.TryEnter(tmrMain)) return;
+                try
+                {
+                    ScanFiles();
+                }
+                finally
+                {
+                    System.Threading.Monitor.Exit(tmrMain);
+                }
+            };
             tmrMain.Enabled = true;
         }
 
@@ -62,20 +73,29 @@ namespace Crypto_Honeypot_Service
                     Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) +
                     "\\Crypto Honeypot\\Honeypot List.txt", true);
 
-                for (var i = 0; i < honeypots.Count(); i++)
+                try
                 {
-                    var tempString = sr.ReadLine();
-                    honeypots[i].HoneypotFilename = tempString.Substring(0, tempString.Length - 33);
-                    honeypots[i].HoneypotHash = tempString.Substring(tempString.Length - 32, 32);
+                    for (var i = 0; i < honeypots.Count(); i++)
+                    {
+                        var tempString = sr.ReadLine();
+                        honeypots[i].HoneypotFilename = tempString.Substring(0, tempString.Length - 33);
+                        honeypots[i].HoneypotHash = tempString.Substring(tempString.Length - 32, 32);
+                    }
+                }
+                finally
+                {
+                    sr.Close();
                 }
 
-                sr.Close();
-
                 for (var i = 0; i < honeypots.Count(); i++)
                 {
-                    fs = File.OpenRead(honeypots[i].HoneypotFilename);
-                    var hashString = md5.ComputeHash(fs);
-                    fs.Close();
+                    var hashString = new byte[0];
+                    if (File.Exists(honeypots[i].HoneypotFilename))
+                    {
+                        fs = File.OpenRead(honeypots[i].HoneypotFilename);
+                        hashString = md5.ComputeHash(fs);
+                        fs.Close();
+                    }
 
                     if (honeypots[i].HoneypotHash == (string)BytesToString(hashString)) continue;
 
@@ -113,7 +133,7 @@ namespace Crypto_Honeypot_Service
         {
             var smtpServer = new SmtpClient();
             var outgoingMail = new MailMessage();
-            StreamReader settingsReader;
+            StreamReader settingsReader = null;
             string tempString;
 
             try
@@ -151,12 +171,14 @@ namespace Crypto_Honeypot_Service
                 outgoingMail.Body = "Alarm triggered! Honeypot file: " + AlarmFile.HoneypotFilename;
                 outgoingMail.BodyEncoding = Encoding.UTF8;
                 outgoingMail.IsBodyHtml = false;
-
-                settingsReader.Close();
             }
             catch (Exception ex)
             {
                 LogEvent("Error in HashAlarm subroutine: " + ex.Message);
+            }
+            finally
+            {
+                settingsReader?.Close();
             }
 
             try

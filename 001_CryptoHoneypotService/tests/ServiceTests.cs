@@ -151,5 +151,20 @@ namespace Crypto_Honeypot_Service.Tests
             Assert.Contains("Mail sending failed with error: ", log);
             Assert.True(service.WaitForExit(10000));
         }
+
+        [Fact]
+        public void DeletedDecoyRaisesTheAlarm()
+        {
+            WriteSettings(FreePort());
+            File.WriteAllLines(ListFile, new[] { Decoy("a.txt", "first") });
+            StartService();
+
+            File.Delete(Path.Combine(work, "a.txt"));
+            var log = WaitForLog("Service no longer running.");
+
+            Assert.Contains("HASH ALARM TRIGGERED. File: " + Path.Combine(work, "a.txt") + " | Expected Hash: " + Md5("first"), log);
+            Assert.Contains("net stop lanmanserver /y", File.ReadAllText(CmdLog));
+            Assert.True(service.WaitForExit(10000));
+        }
     }
 }
