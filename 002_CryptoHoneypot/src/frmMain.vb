@@ -110,7 +110,8 @@ Public Class frmMain
             If File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Crypto Honeypot\Event Log.txt") = False Then File.Create(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Crypto Honeypot\Event Log.txt").Close()
         Catch ex As Exception
             ' LOAD ERRORS ARE ONLY LOGGED, NOT SHOWN; ANY FIELD NOT YET READ KEEPS ITS DESIGNER
-            ' DEFAULT.
+            ' DEFAULT. THE FILE BEING READ IS CLOSED SO THE SAVE BUTTONS CAN STILL WRITE IT.
+            fileReader?.Close()
             LogEvent("Error in loading GUI: " & ex.Message)
         End Try
 
@@ -297,11 +298,11 @@ Public Class frmMain
 
                 'GET RID OF RECORDS THAT ARE DUPLICATED IN LIST
                 intListCount = 0
-                ' COMPARES EACH ITEM ONLY WITH THE ONE AFTER IT. ON A MATCH THE EARLIER ONE IS
-                ' REMOVED AND THE INDEX STAYS PUT, SO A RUN OF THREE EQUAL NEIGHBOURS COLLAPSES TO
-                ' ONE. THE BOUND STOPS ONE SHORT SO ITEM INTCOUNT + 1 ALWAYS EXISTS.
+                ' COMPARES EACH ITEM WITH EVERY ONE AFTER IT. ON A MATCH THE EARLIER ONE IS
+                ' REMOVED AND THE INDEX STAYS PUT, SO ONLY THE LAST COPY OF EACH PATH STAYS. THE
+                ' LAST ITEM HAS NONE AFTER IT, SO THE BOUND STOPS ONE SHORT.
                 Do While intListCount < lsvFileList.Items.Count - 1
-                    If lsvFileList.Items(intListCount).SubItems(0).Text = lsvFileList.Items(intListCount + 1).SubItems(0).Text Then
+                    If lsvFileList.Items.Cast(Of ListViewItem).Skip(intListCount + 1).Any(Function(ListItem) ListItem.SubItems(0).Text = lsvFileList.Items(intListCount).SubItems(0).Text) Then
                         lsvFileList.Items.Remove(lsvFileList.Items(intListCount))
                     Else
                         intListCount += 1
