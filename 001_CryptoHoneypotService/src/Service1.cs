@@ -89,19 +89,19 @@ namespace Crypto_Honeypot_Service
 
                 for (var i = 0; i < honeypots.Count(); i++)
                 {
-                    var hashString = new byte[0];
+                    var hashBytes = new byte[0];
                     if (File.Exists(honeypots[i].HoneypotFilename))
                     {
                         fs = File.OpenRead(honeypots[i].HoneypotFilename);
-                        hashString = md5.ComputeHash(fs);
+                        hashBytes = md5.ComputeHash(fs);
                         fs.Close();
                     }
 
-                    if (honeypots[i].HoneypotHash == (string)BytesToString(hashString)) continue;
+                    if (honeypots[i].HoneypotHash == BytesToString(hashBytes)) continue;
 
                     LogEvent("HASH ALARM TRIGGERED. File: " + honeypots[i].HoneypotFilename +
                              " | Expected Hash: " + honeypots[i].HoneypotHash + " | Actual Hash: " +
-                             (string)BytesToString(hashString));
+                             BytesToString(hashBytes));
                     HashAlarm(honeypots[i]);
                 }
             }
@@ -113,13 +113,12 @@ namespace Crypto_Honeypot_Service
             }
         }
 
-        public object BytesToString(byte[] ByteArray)
+        public string BytesToString(byte[] ByteArray)
         {
             var myString = "";
-            var x = 0;
             try
             {
-                for (x = 0; x <= ByteArray.Length - 1; x++) myString += ByteArray[x].ToString("X2");
+                for (var x = 0; x <= ByteArray.Length - 1; x++) myString += ByteArray[x].ToString("X2");
             }
             catch (Exception ex)
             {
