@@ -335,7 +335,7 @@ Public Class frmMain
     End Sub
 
     'WHEN FORM IS REZIED, RESIZE THE FILE LIST BOX TO REFLECT NEW WINDOW SIZE
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub FrmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
 
         Try
             ' THE OFFSETS KEEP THE LIST'S MARGINS. AT THE MINIMUM FORM SIZE OF 697 X 336 THE LIST
@@ -381,7 +381,7 @@ Public Class frmMain
         Dim services As ServiceController()
         Dim blnService As Boolean = False
         ' READ ONLY WHEN THE SERVICE IS FOUND; THE DEFAULT NEVER DRIVES THE BUTTONS.
-        Dim strServiceStatus As ServiceControllerStatus = ServiceControllerStatus.Stopped
+        Dim serviceStatus As ServiceControllerStatus = ServiceControllerStatus.Stopped
 
         Try
             services = ServiceController.GetServices
@@ -391,7 +391,7 @@ Public Class frmMain
                 'MARK AS INSTALLED IF YES AND GET STATUS OF SERVICE
                 If ServiceController1.ServiceName = "CryptoHoneypot" Then
                     blnService = True
-                    strServiceStatus = ServiceController1.Status
+                    serviceStatus = ServiceController1.Status
                 End If
             Next
 
@@ -404,7 +404,7 @@ Public Class frmMain
                 btnStop.Enabled = False
             Else
                 'DISABLE AND ENABLE BUTTONS AND MODIFY TEXT BASED ON SERVICE STATUS
-                Select Case strServiceStatus
+                Select Case serviceStatus
                     ' EVERY PENDING STATE DISABLES ALL FOUR BUTTONS, SO NO SECOND COMMAND CAN BE
                     ' SENT WHILE ONE IS STILL IN PROGRESS.
                     Case ServiceControllerStatus.StartPending
